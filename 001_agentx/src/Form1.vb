@@ -784,7 +784,7 @@ Public Class Form1
     Dim idStr As StringBuilder
     Dim success As Boolean
 
-    hFile = Win32.CreateFile(_f, 0, Win32.EFileShare.Read Or Win32.EFileShare.Write, Nothing, Win32.ECreationDisposition.OPEN_EXISTING, Win32.EFileAttributes.FILE_ATTRIBUTE_NORMAL, Nothing)
+    hFile = Win32.CreateFile(_f, 0, Win32.EFileShare.FILE_SHARE_READ Or Win32.EFileShare.FILE_SHARE_WRITE, Nothing, Win32.ECreationDisposition.OPEN_EXISTING, Win32.EFileAttributes.FILE_ATTRIBUTE_NORMAL, Nothing)
     ' The create-or-get control code gives a file without an object ID a new one, so this call can
     ' write to the volume. The 64-byte buffer holds the returned structure, and its first 16 bytes
     ' are the ID read below.
@@ -833,7 +833,7 @@ Public Class Form1
     Catch ex As Exception
       txtDBFile.Text = Application.StartupPath & "\browsex.db"
       txtWatchDir.Text = "C:\"
-      txtIconCacheDir.Text = Application.StartupPath & "\Cache\"
+      txtIconCacheDir.Text = Application.StartupPath & "\cache\"
 
       chkCheck.Checked = False
       conf.IsWatching = False

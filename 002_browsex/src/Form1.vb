@@ -104,7 +104,7 @@ Public Class Form1
         TabPage1.Text = text
         ' The newest search goes to the top of the history list.
         cmbForm.Items.Insert(0, text)
-        If cmbForm.Items.Count >= 20 Then
+        If cmbForm.Items.Count > 20 Then
             cmbForm.Items.RemoveAt(20)
         End If
         ' The page is built in full (header, items, footer) and assigned once, so the browser
@@ -134,6 +134,7 @@ Public Class Form1
 
     Private Sub Footer()
         Dim sbFooter As New StringBuilder
+        sbFooter.Append(_tmpl_footer)
         _sbHtml.Append(sbFooter)
 
     End Sub
@@ -1156,8 +1157,8 @@ Public Class Form1
         Dim outBuf As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(64)
         Dim SFH As SafeFileHandle = Win32.CreateFile(_f, _
                                                      0, _
-                                                     Win32.EFileShare.Read Or _
-                                                     Win32.EFileShare.Write, _
+                                                     Win32.EFileShare.FILE_SHARE_READ Or _
+                                                     Win32.EFileShare.FILE_SHARE_WRITE, _
                                                      Nothing, _
                                                      Win32.ECreationDisposition.OPEN_EXISTING, _
                                                      Win32.EFileAttributes.FILE_ATTRIBUTE_NORMAL, _
