@@ -93,7 +93,6 @@ Public Class Form1
       ' The button caption doubles as the stop flag. btnAdd_Click sets "停止中..." while DoEvents
       ' lets clicks through, so these three caption strings must stay identical.
       If btnAdd.Text = "停止中..." Then
-        btnAdd.Text = "ファイル追加"
         Exit Sub
       End If
 
@@ -103,10 +102,9 @@ Public Class Form1
     Next
 
     For Each d As String In Directory.GetDirectories(dir)
+      If btnAdd.Text = "停止中..." Then Exit Sub
       SearchDir(d)
     Next
-
-    btnAdd.Text = "ファイル追加"
   End Sub
 
   Private Sub InsertFile(ByVal f As String)
@@ -148,9 +146,7 @@ Public Class Form1
   End Sub
 
   Private Sub IconCache(ByVal f As String, ByVal md5 As String)
-    ' conf.IconCacheDir is joined with no separator and is set only by LoadConf and SaveConf, not
-    ' by edits to the text box.
-    Dim cache_dir = conf.IconCacheDir & PathFromString(md5, _cache_dir_level)
+    Dim cache_dir = Path.Combine(txtIconCacheDir.Text, PathFromString(md5, _cache_dir_level))
     Dim cache_file = cache_dir & md5 & ".png"
 
     If File.Exists(cache_file) Then
@@ -175,7 +171,9 @@ Public Class Form1
       If Not hTrayIcon.Equals(IntPtr.Zero) Then
         Dim bm As Bitmap = Icon.FromHandle(trayIcon.hIcon).ToBitmap
 
-        bm.Save(cache_file, Imaging.ImageFormat.Png)
+        Using fs As New FileStream(cache_file, FileMode.Create)
+          bm.Save(fs, Imaging.ImageFormat.Png)
+        End Using
       End If
     End If
   End Sub
@@ -189,7 +187,7 @@ Public Class Form1
     Dim y As Integer
     src = New Bitmap(f)
     Dim sizes() As Integer = {32, 64, 128, 256}
-    Dim dir = conf.IconCacheDir & PathFromString(md5, _cache_dir_level)
+    Dim dir = Path.Combine(txtIconCacheDir.Text, PathFromString(md5, _cache_dir_level))
 
     ' The longer side is scaled to 256 and the aspect ratio kept. For example, 1024×768 gives p =
     ' 0.25 and a 256×192 thumbnail.
@@ -208,7 +206,9 @@ Public Class Form1
     g.InterpolationMode = Drawing2D.InterpolationMode.Default
     g.DrawImage(src, 0, 0, x, y)
 
-    bm.Save(dir & md5 & ".png", Imaging.ImageFormat.Png)
+    Using fs As New FileStream(dir & md5 & ".png", FileMode.Create)
+      bm.Save(fs, Imaging.ImageFormat.Png)
+    End Using
   End Sub
 
   ''' <summary>
@@ -282,6 +282,7 @@ Public Class Form1
     Logging("開始時刻 " & System.DateTime.Now.ToLocalTime)
 
     SearchDir(txtWatchDir.Text)
+    btnAdd.Text = "ファイル追加"
 
     Logging("停止時刻 " & System.DateTime.Now.ToLocalTime)
 
@@ -330,6 +331,7 @@ Public Class Form1
                  "WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
       Logging("Changed: LastWriteTime " & e.FullPath)
     End If
+    odb_v.Close()
     con.Close()
   End Sub
 
