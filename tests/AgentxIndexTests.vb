@@ -1,8 +1,7 @@
-Imports agentx
 
 ''' <summary>agentx's Form1 with its drop handler reachable, as a drop on the window raises it.</summary>
 Public Class DropTarget
-    Inherits Form1
+    Inherits agentx.Form1
 
     Public Sub Drop(ParamArray paths As String())
         OnDragDrop(New DragEventArgs(New DataObject(DataFormats.FileDrop, paths), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))

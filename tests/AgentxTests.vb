@@ -1,11 +1,10 @@
-Imports agentx
 
 Public Class AgentxDatabaseTests
     Implements IDisposable
 
     Private ReadOnly dir As String = NewTempDir()
     Private ReadOnly db As String = Path.Combine(dir, "browsex.db")
-    Private ReadOnly form As New Form1
+    Private ReadOnly form As New agentx.Form1
 
     Public Sub New()
         form.Show()
@@ -63,14 +62,14 @@ Public Class AgentxSettingsTests
     <Fact>
     Public Sub SettingsAreWrittenOnCloseAndReadAtStart()
         File.Delete(confFile)
-        Dim first As New Form1
+        Dim first As New agentx.Form1
         first.Show()
         first.txtDBFile.Text = "/tmp/a b/x.db"
         first.txtWatchDir.Text = "/tmp/watch"
         first.txtIconCacheDir.Text = "/tmp/icons/"
         first.Close()
 
-        Dim second As New Form1
+        Dim second As New agentx.Form1
         second.Show()
         Assert.Equal("/tmp/a b/x.db", second.txtDBFile.Text)
         Assert.Equal("/tmp/watch", second.txtWatchDir.Text)
@@ -82,7 +81,7 @@ Public Class AgentxSettingsTests
     <Fact>
     Public Sub BrokenSettingsFallBackToDefaults()
         File.WriteAllText(confFile, "<not a settings file")
-        Dim form As New Form1
+        Dim form As New agentx.Form1
         form.Show()
         Assert.Equal(Application.StartupPath & "\browsex.db", form.txtDBFile.Text)
         Assert.Equal(Application.StartupPath & "\cache\", form.txtIconCacheDir.Text)

@@ -141,18 +141,17 @@ Public Class Form1
 
     Private Sub Files(text As String)
         cmbForm.Text = text
-        ' Lowercasing happens before the prefix checks, so ":FILE" also switches mode. Every
-        ' search term below is lowercased too.
-        text = text.ToLower
+        ' The prefixes switch the mode in any case, so ":FILE" also works. The search terms keep
+        ' their case, since a tag is compared exactly as it was written.
 
         '-------------------------------------------------------------------------- Search Mode
-        If text.StartsWith(":file") Then
+        If text.ToLower.StartsWith(":file") Then
             FormMode(eFormMode.SearchFileName)
-            text = text.Replace(":file", "")
+            text = text.Substring(":file".Length)
         End If
-        If text.StartsWith(":tag") Then
+        If text.ToLower.StartsWith(":tag") Then
             FormMode(eFormMode.SearchTagName)
-            text = text.Replace(":tag", "")
+            text = text.Substring(":tag".Length)
         End If
 
         Dim sdr As SQLiteDataReader
@@ -162,7 +161,7 @@ Public Class Form1
         _total_length = 0
         _num_rows = 0
         ' This lists every file whose MD5 occurs on more than one row, ignoring the search box.
-        If text = ":samemd5" Then
+        If text.ToLower = ":samemd5" Then
             sSql = "SELECT * FROM File WHERE MD5 IN (SELECT MD5 FROM File GROUP BY MD5 HAVING COUNT(MD5) > 1)"
         Else
             Dim sNot As String

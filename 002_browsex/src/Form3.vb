@@ -1,7 +1,8 @@
 Public Class Form3
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
-        ' Hiding does not raise FormClosed, so IsDeleting is left unchanged.
+        ' Hiding does not raise FormClosed, so the running deletion is stopped here.
+        Form1.IsDeleting = False
         Me.Hide()
     End Sub
 
