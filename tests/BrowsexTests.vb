@@ -194,6 +194,8 @@ Public Class BrowsexTests
         Assert.DoesNotContain("選択", form.lblStatus1.Text)
         form.mnuEditSelectAll.PerformClick()
         Assert.EndsWith("5 個のオブジェクトを選択", form.lblStatus1.Text)
+        form.btnRenew.PerformClick()
+        Assert.DoesNotContain("選択", form.lblStatus1.Text)
     End Sub
 
     <Fact>
@@ -235,19 +237,13 @@ Public Class BrowsexTests
     Public Sub CancelStopsADeletion()
         form.mnuEditSelectAll.PerformClick()
         Dim progress = browsex.My.MyProject.Forms.Form3
-        Dim t As New Timer With {.Interval = 1}
-        AddHandler t.Tick, Sub()
-                               If progress.Visible Then
-                                   t.Stop()
-                                   progress.btnCancel.PerformClick()
-                               End If
-                           End Sub
-        t.Start()
+        Dim cancelAtFirst As EventHandler = Sub() progress.btnCancel.PerformClick()
+        AddHandler progress.Label1.TextChanged, cancelAtFirst
         AnswerDialog(DialogResult.Yes)
         form.btnDel.PerformClick()
+        RemoveHandler progress.Label1.TextChanged, cancelAtFirst
 
-        Dim left = CLng(Query(db, "SELECT COUNT(*) FROM File"))
-        Assert.InRange(left, 1L, 4L)
+        Assert.Equal(4L, Query(db, "SELECT COUNT(*) FROM File"))
         Assert.False(progress.Visible)
     End Sub
 

@@ -157,9 +157,11 @@ Public Class Form1
         Dim sdr As SQLiteDataReader
         Dim sSearch As String = ""
         Dim sSql As String = ""
-        ' The totals are rebuilt on every render, and the status bar reads them afterward.
+        ' The totals are rebuilt on every render, and the status bar reads them afterward. A new
+        ' page has nothing checked.
         _total_length = 0
         _num_rows = 0
+        _selected_num = 0
         ' This lists every file whose MD5 occurs on more than one row, ignoring the search box.
         If text.ToLower = ":samemd5" Then
             sSql = "SELECT * FROM File WHERE MD5 IN (SELECT MD5 FROM File GROUP BY MD5 HAVING COUNT(MD5) > 1)"
