@@ -84,15 +84,14 @@ Public Class AgentxIndexTests
                 File.WriteAllText(Path.Combine(watch, d, i & ".txt"), d & i)
             Next
         Next
-        Dim t As New Timer With {.Interval = 10}
-        AddHandler t.Tick, Sub()
-                               t.Stop()
-                               form.btnAdd.PerformClick()
-                           End Sub
-        t.Start()
+        ' A second click while the first file is being added, as a user would stop the scan.
+        Dim stopAtFirst As EventHandler = Sub()
+                                              If form.btnAdd.Text = "停止" AndAlso CStr(form.ListBox1.SelectedItem).StartsWith("処理中のファイル") Then form.btnAdd.PerformClick()
+                                          End Sub
+        AddHandler form.ListBox1.SelectedIndexChanged, stopAtFirst
         form.btnAdd.PerformClick()
 
-        Assert.True(Rows() < 20)
+        Assert.Equal(1L, Rows())
         Assert.Equal("ファイル追加", form.btnAdd.Text)
     End Sub
 
