@@ -116,6 +116,7 @@ Friend Class PageView
         Dim el = CType(n, Element)
         If Hidden(el) Then Return
         Dim block = BlockTags.Contains(el.Name) OrElse Regex.IsMatch(el.GetAttribute("style"), "display\s*:\s*block", RegexOptions.IgnoreCase)
+        If block Then f.Break()
         Select Case el.Name
             Case "head", "script", "style", "title"
                 Return
@@ -124,7 +125,6 @@ Friend Class PageView
                 f.X += 1
                 f.Break()
             Case "input"
-                If block Then f.Break()
                 If el.IsCheckBox Then
                     f.Place(New Box With {.Target = el}, 18, 16)
                 Else
@@ -137,7 +137,6 @@ Friend Class PageView
                 Dim h = If(img Is Nothing OrElse img.Width = 0, w, CInt(img.Height * w / img.Width))
                 f.Place(New Box With {.Target = el}, w + 4, h + 2)
             Case "table"
-                f.Break()
                 Table(el, f, font)
                 Return
             Case "a"
@@ -147,7 +146,6 @@ Friend Class PageView
         End Select
         Dim m = Regex.Match(el.GetAttribute("style"), "font-size\s*:\s*([\d.]+)pt", RegexOptions.IgnoreCase)
         If m.Success Then font = FontOf(font, Single.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture), font.Style)
-        If block Then f.Break()
         For Each k In el.Kids
             Walk(k, f, font, link)
         Next
