@@ -181,6 +181,16 @@ Public Class BrowsexTests
         form.mnuViewByName.PerformClick()
         Assert.Equal("say ""hi"" it's.txt", Names()(0))
         Assert.True(form.mnuViewByName.Checked)
+
+        ' MD5s: say… 7694…, alpha c9a3…, beta e941…
+        Dim byMD5 = {"say ""hi"" it's.txt", "alpha.txt", "beta.txt"}
+        form.mnuViewByMD5.PerformClick()
+        Assert.Equal(byMD5, Names().Where(Function(n) byMD5.Contains(n)).ToArray())
+        Assert.Contains("MD5▲", Page.Body.InnerText.Replace(" ", ""))
+        form.mnuViewByMD5.PerformClick()
+        Assert.Equal(byMD5.Reverse(), Names().Where(Function(n) byMD5.Contains(n)).ToArray())
+        Assert.Contains("MD5▼", Page.Body.InnerText.Replace(" ", ""))
+        Assert.True(form.mnuViewByMD5.Checked)
     End Sub
 
     <Fact>

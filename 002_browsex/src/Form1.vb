@@ -479,6 +479,10 @@ Public Class Form1
         Func_Sort("LastWriteTime")
     End Sub
 
+    Private Sub mnuViewByMD5_Click(sender As Object, e As EventArgs) Handles mnuViewByMD5.Click
+        Func_Sort("MD5")
+    End Sub
+
     Private Sub mnuHashShareComDownload_Click(sender As Object, e As EventArgs) Handles mnuHashShareComDownload.Click
         MsgBox("チョト待テクダサイーイ")
     End Sub
