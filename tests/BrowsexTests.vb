@@ -191,6 +191,7 @@ Public Class BrowsexTests
         Assert.Equal(byMD5.Reverse(), Names().Where(Function(n) byMD5.Contains(n)).ToArray())
         Assert.Contains("MD5▼", Page.Body.InnerText.Replace(" ", ""))
         Assert.True(form.mnuViewByMD5.Checked)
+        Assert.False(form.mnuViewByName.Checked)
     End Sub
 
     <Fact>

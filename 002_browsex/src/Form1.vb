@@ -750,20 +750,20 @@ Public Class Form1
         Select Case conf.Sort
             Case "FullName"
                 _name_arrow = conf.Arrow
-                mnuViewByName.Checked = ("FullName" = conf.Sort)
             Case "LastWriteTime"
                 _lastwritetime_arrow = conf.Arrow
-                mnuViewByModifiedTime.Checked = ("LastWriteTime" = conf.Sort)
             Case "Type"
                 _type_arrow = conf.Arrow
-                mnuViewByType.Checked = ("Type" = conf.Sort)
             Case "Length"
                 _length_arrow = conf.Arrow
-                mnuViewBySize.Checked = ("Length" = conf.Sort)
             Case "MD5"
                 _md5_arrow = conf.Arrow
-                mnuViewByMD5.Checked = ("MD5" = conf.Sort)
         End Select
+        mnuViewByName.Checked = ("FullName" = conf.Sort)
+        mnuViewByModifiedTime.Checked = ("LastWriteTime" = conf.Sort)
+        mnuViewByType.Checked = ("Type" = conf.Sort)
+        mnuViewBySize.Checked = ("Length" = conf.Sort)
+        mnuViewByMD5.Checked = ("MD5" = conf.Sort)
 
         Renew(_cmbForm.Text)
 
