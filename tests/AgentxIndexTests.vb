@@ -59,6 +59,16 @@ Public Class AgentxIndexTests
         Assert.True(condition())
     End Sub
 
+    ''' <summary>Runs the action once, while the scan logs the first file it adds.</summary>
+    Private Sub AtFirstFile(action As Action)
+        Dim done = False
+        AddHandler form.ListBox1.SelectedIndexChanged, Sub()
+                                                           If done OrElse Not CStr(form.ListBox1.SelectedItem).StartsWith("処理中のファイル") Then Return
+                                                           done = True
+                                                           action()
+                                                       End Sub
+    End Sub
+
     <Fact>
     Public Sub AddFilesInsertsEachFileOnceWithItsIcon()
         Dim a = Path.Combine(watch, "a.txt")
@@ -85,10 +95,7 @@ Public Class AgentxIndexTests
             Next
         Next
         ' A second click while the first file is being added, as a user would stop the scan.
-        Dim stopAtFirst As EventHandler = Sub()
-                                              If form.btnAdd.Text = "停止" AndAlso CStr(form.ListBox1.SelectedItem).StartsWith("処理中のファイル") Then form.btnAdd.PerformClick()
-                                          End Sub
-        AddHandler form.ListBox1.SelectedIndexChanged, stopAtFirst
+        AtFirstFile(Sub() form.btnAdd.PerformClick())
         form.btnAdd.PerformClick()
 
         Assert.Equal(1L, Rows())
@@ -111,6 +118,55 @@ Public Class AgentxIndexTests
 
         File.Delete(g)
         WaitFor(Function() Rows() = 0)
+    End Sub
+
+    <Fact>
+    Public Sub ScanGoesOnWhenWatchingStartsDuringIt()
+        Dim f = Path.Combine(watch, "new.txt")
+        ' At the first file, the user turns watching on and a new file comes in.
+        AtFirstFile(Sub()
+                        form.chkCheck.Checked = True
+                        File.WriteAllText(f, "new")
+                        WaitFor(Function() Rows("FullName = '" & f & "'") = 1)
+                    End Sub)
+        form.btnAdd.PerformClick()
+
+        Assert.Equal(3L, Rows())
+        Assert.Equal("ファイル追加", form.btnAdd.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ScanLogsAFileItCannotReadAndGoesOn()
+        Dim a = Path.Combine(watch, "a.txt")
+        Using writer As New FileStream(a, FileMode.Open, FileAccess.Write, FileShare.None)
+            form.btnAdd.PerformClick()
+        End Using
+
+        Assert.Equal(1L, Rows())
+        Assert.Equal(1L, Rows("FullName = '" & Path.Combine(watch, "sub", "b.png") & "'"))
+        Assert.Contains(form.ListBox1.Items.Cast(Of String), Function(l) l.EndsWith(" " & a) AndAlso Not l.StartsWith("処理中"))
+        Assert.Equal("ファイル追加", form.btnAdd.Text)
+    End Sub
+
+    ''' <summary>Raises a watcher event and runs its handler at once, so that a failure shows here.</summary>
+    Private Sub Raise(change As WatcherChangeTypes, name As String)
+        form.FileSystemWatcher1.SynchronizingObject = Nothing
+        Dim raiser = GetType(FileSystemWatcher).GetMethod("On" & change.ToString, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        raiser.Invoke(form.FileSystemWatcher1, {New FileSystemEventArgs(change, watch, name)})
+    End Sub
+
+    <Fact>
+    Public Sub WatchLeavesWhatItCannotIndex()
+        Directory.CreateDirectory(Path.Combine(watch, "folder"))
+        Raise(WatcherChangeTypes.Created, "folder")
+        Raise(WatcherChangeTypes.Changed, "folder")
+        ' a.txt was there before watching began, so it has no row.
+        Raise(WatcherChangeTypes.Changed, "a.txt")
+        Using writer As New FileStream(Path.Combine(watch, "busy.txt"), FileMode.CreateNew, FileAccess.Write, FileShare.None)
+            Raise(WatcherChangeTypes.Created, "busy.txt")
+        End Using
+
+        Assert.Equal(0L, Rows())
     End Sub
 
     <Fact>

@@ -29,11 +29,15 @@ Public Module SHGetFileInfo
         ret = SHGetFileInfoW(pszPath, 0, shinfo, Marshal.SizeOf(shinfo), uFlags)
 
         Try
-            Return System.Drawing.Icon.FromHandle(shinfo.hIcon)
+            Return System.Drawing.Icon.FromHandle(shinfo.hIcon).Clone()
         Catch
             Return Nothing
+        Finally
+            DestroyIcon(shinfo.hIcon)
         End Try
     End Function
+
+    Public Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     <StructLayout(LayoutKind.Sequential)> _
 Structure SHFILEINFO
@@ -49,7 +53,7 @@ Structure SHFILEINFO
     ''' Field order and the fixed string sizes set the native layout. Marshal.SizeOf of this
     ''' structure is passed as cbFileInfo, so changing a field changes the size the shell is told.
     ''' </summary>
-    <StructLayout(LayoutKind.Sequential)> _
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
 Structure SHFILEINFOW
         Public hIcon As IntPtr          '  : icon
         Public iIcon As Integer         '  : icoIndex
@@ -108,12 +112,12 @@ Module Win32
 
         FILE_FLAG_WRITE_THROUGH = &H80000000
         FILE_FLAG_OVERLAPPED = &H40000000
-        FILE_FLAG_NO_BUFFERING = &H2000000
+        FILE_FLAG_NO_BUFFERING = &H20000000
         FILE_FLAG_RANDOM_ACCESS = &H10000000
         FILE_FLAG_SEQUENTIAL_SCAN = &H8000000
         FILE_FLAG_DELETE_ON_CLOSE = &H4000000
         FILE_FLAG_BACKUP_SEMANTICS = &H2000000
-        FILE_FLAG_POSIX_SEMANTICS = &H100000
+        FILE_FLAG_POSIX_SEMANTICS = &H1000000
         FILE_FLAG_OPEN_REPARSE_POINT = &H200000
         FILE_FLAG_OPEN_NO_RECALL = &H100000
 
@@ -147,7 +151,7 @@ Module Win32
     ''' SetLastError is set, so after a False return read the cause with Marshal.GetLastWin32Error.
     ''' </summary>
     <DllImport("kernel32.dll", EntryPoint:="DeviceIoControl", ExactSpelling:=True, CharSet:=CharSet.Auto, SetLastError:=True)> _
-    Public Function DeviceIoControl(ByVal hDevice As Microsoft.Win32.SafeHandles.SafeFileHandle, ByVal dwIoControlCode As Integer, ByVal lpInBuffer As IntPtr, ByVal nInBufferSize As Integer, ByVal lpOutBuffer As IntPtr, ByVal nOutBufferSize As Integer, ByRef lpBytesReturned As Integer, ByVal lpOverlapped As System.Threading.NativeOverlapped) As Boolean
+    Public Function DeviceIoControl(ByVal hDevice As Microsoft.Win32.SafeHandles.SafeFileHandle, ByVal dwIoControlCode As Integer, ByVal lpInBuffer As IntPtr, ByVal nInBufferSize As Integer, ByVal lpOutBuffer As IntPtr, ByVal nOutBufferSize As Integer, ByRef lpBytesReturned As Integer, ByVal lpOverlapped As IntPtr) As Boolean
     End Function
 
     ''' <summary>

@@ -89,60 +89,68 @@ Public Class Form1
   End Sub
 
   Public Sub SearchDir(ByVal dir As String)
-    For Each f As String In Directory.GetFiles(dir)
-      ' The button caption doubles as the stop flag. btnAdd_Click sets "停止中..." while DoEvents
-      ' lets clicks through, so these three caption strings must stay identical.
-      If btnAdd.Text = "停止中..." Then
-        Exit Sub
-      End If
+    Try
+      For Each f As String In Directory.GetFiles(dir)
+        ' The button caption doubles as the stop flag. btnAdd_Click sets "停止中..." while
+        ' DoEvents lets clicks through, so these three caption strings must stay identical.
+        If btnAdd.Text = "停止中..." Then
+          Exit Sub
+        End If
 
-      InsertFile(f)
+        InsertFile(f)
 
-      Application.DoEvents()
-    Next
+        Application.DoEvents()
+      Next
 
-    For Each d As String In Directory.GetDirectories(dir)
-      If btnAdd.Text = "停止中..." Then Exit Sub
-      SearchDir(d)
-    Next
+      For Each d As String In Directory.GetDirectories(dir)
+        If btnAdd.Text = "停止中..." Then Exit Sub
+        SearchDir(d)
+      Next
+    Catch ex As Exception
+      Logging(ex.Message)
+    End Try
   End Sub
 
   Private Sub InsertFile(ByVal f As String)
-    Dim objID As String = GetObjectID(f)
-    Dim fi As New FileInfo(f)
-    Dim md5 As String
-    fin_count += 1
-    fin_length += fi.Length
-    processing_filename = f
+    Try
+      Dim objID As String = GetObjectID(f)
+      Dim fi As New FileInfo(f)
+      Dim md5 As String
+      fin_count += 1
+      fin_length += fi.Length
+      processing_filename = f
 
-    Logging("処理中のファイル " & processing_filename)
+      Logging("処理中のファイル " & processing_filename)
 
-    ' Identity is the object ID, not the path. A known ID with a new path only has its FullName
-    ' rewritten, and MD5 and the icon cache are produced only for new rows.
-    If ExScalar("SELECT COUNT(FileID) FROM File WHERE ObjectId = '" & objID & "'") = 0 Then
-      md5 = MD5FromFile2(f)
-      ExNonQuery("INSERT INTO File ( " & _
-                 "  ObjectID, " & _
-                 "   MD5, " & _
-                 "   Length, " & _
-                 "   LastWriteTime, " & _
-                 "   FullName, " & _
-                 "   Type, " & _
-                 "   Descri ) VALUES ( " & _
-                 "  '" & objID & "', " & _
-                 "   '" & md5 & "', " & _
-                 "   '" & fi.Length & "', " & _
-                 "   '" & fi.LastWriteTime & "', " & _
-                 "   '" & f.Replace("'", "''") & "', " & _
-                 "   '" & Path.GetExtension(f).Replace("'", "''") & "', " & _
-                 "   '')")
-      IconCache(f, md5)
-    Else
-      ExNonQuery("UPDATE File SET " & _
-                 "FullName = '" & f.Replace("'", "''") & "' " & _
-                 "WHERE ObjectId = '" & objID & "' and " & _
-                 "FullName != '" & f.Replace("'", "''") & "'")
-    End If
+      ' Identity is the object ID, not the path. A known ID with a new path only has its FullName
+      ' rewritten, and MD5 and the icon cache are produced only for new rows.
+      If ExScalar("SELECT COUNT(FileID) FROM File WHERE ObjectId = '" & objID & "'") = 0 Then
+        md5 = MD5FromFile2(f)
+        ExNonQuery("INSERT INTO File ( " & _
+                   "  ObjectID, " & _
+                   "   MD5, " & _
+                   "   Length, " & _
+                   "   LastWriteTime, " & _
+                   "   FullName, " & _
+                   "   Type, " & _
+                   "   Descri ) VALUES ( " & _
+                   "  '" & objID & "', " & _
+                   "   '" & md5 & "', " & _
+                   "   '" & fi.Length & "', " & _
+                   "   '" & fi.LastWriteTime & "', " & _
+                   "   '" & f.Replace("'", "''") & "', " & _
+                   "   '" & Path.GetExtension(f).Replace("'", "''") & "', " & _
+                   "   '')")
+        IconCache(f, md5)
+      Else
+        ExNonQuery("UPDATE File SET " & _
+                   "FullName = '" & f.Replace("'", "''") & "' " & _
+                   "WHERE ObjectId = '" & objID & "' and " & _
+                   "FullName != '" & f.Replace("'", "''") & "'")
+      End If
+    Catch ex As Exception
+      Logging(ex.Message & " " & f)
+    End Try
   End Sub
 
   Private Sub IconCache(ByVal f As String, ByVal md5 As String)
@@ -174,6 +182,8 @@ Public Class Form1
         Using fs As New FileStream(cache_file, FileMode.Create)
           bm.Save(fs, Imaging.ImageFormat.Png)
         End Using
+        bm.Dispose()
+        DestroyIcon(trayIcon.hIcon)
       End If
     End If
   End Sub
@@ -209,6 +219,9 @@ Public Class Form1
     Using fs As New FileStream(dir & md5 & ".png", FileMode.Create)
       bm.Save(fs, Imaging.ImageFormat.Png)
     End Using
+    g.Dispose()
+    bm.Dispose()
+    src.Dispose()
   End Sub
 
   ''' <summary>
@@ -308,17 +321,20 @@ Public Class Form1
 #Region "ファイル監視(それぞれのイベント)"
   ''' <summary>
   ''' SynchronizingObject is the form, so watcher events run on the UI thread one after another.
-  ''' Because they share con, they must not run in parallel.
+  ''' Because they share con, they must not run in parallel. An event that comes through DoEvents
+  ''' during a scan gives con back to the scan when it ends.
   ''' </summary>
   Private Sub FileSystemWatcher1_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Changed
     Dim fi As New FileInfo(e.FullPath)
     Dim odb_v As SQLiteDataReader
+    Dim prevCon As SQLiteConnection = con
 
     con = ExOpen("Data Source=" & txtDBFile.Text)
     odb_v = ExReaderRead("SELECT * FROM File WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
     ' ExReaderRead has already called Read, so this compares against the first row with this path.
-    ' A row for the path is expected.
-    If fi.Length <> odb_v("Length") Then
+    ' A path with no row (a folder, or a file added before watching began) is left alone.
+    If Not odb_v.HasRows Then
+    ElseIf fi.Length <> odb_v("Length") Then
       ExNonQuery("UPDATE File SET " & _
                  "   Length = '" & fi.Length & "', " & _
                  "   MD5 = '" & MD5FromFile2(e.FullPath) & "', " & _
@@ -333,28 +349,36 @@ Public Class Form1
     End If
     odb_v.Close()
     con.Close()
+    con = prevCon
   End Sub
 
   Private Sub FileSystemWatcher1_Renamed(ByVal sender As Object, ByVal e As System.IO.RenamedEventArgs) Handles FileSystemWatcher1.Renamed
+    Dim prevCon As SQLiteConnection = con
     con = ExOpen("Data Source=" & txtDBFile.Text)
     ExNonQuery("UPDATE File SET " & _
                "   FullName = '" & e.FullPath.Replace("'", "''") & "' " & _
                "WHERE FullName = '" & e.OldFullPath.Replace("'", "''") & "'", True)
     Logging("Renamed: " & e.OldFullPath & "->" & e.FullPath)
     con.Close()
+    con = prevCon
   End Sub
 
   Private Sub FileSystemWatcher1_Deleted(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Deleted
+    Dim prevCon As SQLiteConnection = con
     con = ExOpen("Data Source=" & txtDBFile.Text)
     ExNonQuery("DELETE FROM File WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'", True)
     Logging("Deleted: " & e.FullPath)
     con.Close()
+    con = prevCon
   End Sub
 
   Private Sub FileSystemWatcher1_Created(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Created
     Dim fi As FileInfo = New FileInfo(e.FullPath)
     Dim md5 As String = MD5FromFile(e.FullPath)
+    ' A folder, or a file its writer still holds, cannot be read: it is left for a later scan.
+    If md5 Is Nothing Then Exit Sub
     Dim objID As String = GetObjectID(e.FullPath)
+    Dim prevCon As SQLiteConnection = con
 
     con = ExOpen("Data Source=" & txtDBFile.Text)
     ' A known object ID means a file moved into the folder. Its existing row is updated rather
@@ -384,14 +408,15 @@ Public Class Form1
                  "  '' )")
     End If
     con.Close()
+    con = prevCon
   End Sub
 #End Region
 
   Private Sub chkCheck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkCheck.CheckedChanged
     If chkCheck.Checked Then
       ' This connection is never opened here. Each watcher event opens its own connection into
-      ' con.
-      con = ExConnection("Data Source=" & txtDBFile.Text)
+      ' con. A running scan keeps its open one.
+      If con Is Nothing OrElse con.State = ConnectionState.Closed Then con = ExConnection("Data Source=" & txtDBFile.Text)
       Me.FileSystemWatcher1.Path = txtWatchDir.Text
       Me.FileSystemWatcher1.EnableRaisingEvents = True
     Else
@@ -469,21 +494,29 @@ Public Class Form1
     '存在するファイルのオブジェクト ID から、同じオブジェクト ID を持つが、異なるファイル名である場合、通知を表示する。
     Dim idstr As String
 
-    For Each f As String In Directory.GetFiles(dir)
-      idstr = GetObjectID(f)
-      Logging(idstr & " " & f, True)
-      ' A row with this file's ID but another path means the file moved. Every row with that ID is
-      ' pointed at the current path.
-      If ExScalar("SELECT COUNT(FileID) FROM File WHERE ObjectID = '" & idstr & "' AND FullName != '" & f.Replace("'", "''") & "'") > 0 Then
-        ExNonQuery("UPDATE File SET FullName = '" & f.Replace("'", "''") & "' WHERE ObjectID = '" & idstr & "'")
-        Logging("修復 " & f)
-      End If
-      Application.DoEvents()
-    Next
+    Try
+      For Each f As String In Directory.GetFiles(dir)
+        Try
+          idstr = GetObjectID(f)
+          Logging(idstr & " " & f, True)
+          ' A row with this file's ID but another path means the file moved. Every row with that
+          ' ID is pointed at the current path.
+          If ExScalar("SELECT COUNT(FileID) FROM File WHERE ObjectID = '" & idstr & "' AND FullName != '" & f.Replace("'", "''") & "'") > 0 Then
+            ExNonQuery("UPDATE File SET FullName = '" & f.Replace("'", "''") & "' WHERE ObjectID = '" & idstr & "'")
+            Logging("修復 " & f)
+          End If
+        Catch ex As Exception
+          Logging(ex.Message & " " & f)
+        End Try
+        Application.DoEvents()
+      Next
 
-    For Each d As String In Directory.GetDirectories(dir)
-      FileCheck(d)
-    Next
+      For Each d As String In Directory.GetDirectories(dir)
+        FileCheck(d)
+      Next
+    Catch ex As Exception
+      Logging(ex.Message)
+    End Try
   End Sub
 #End Region
 #End Region
@@ -644,7 +677,7 @@ Public Class Form1
     Catch ex As Exception
     End Try
 
-    Return False
+    Return Nothing
   End Function
 
   Private Function MD5FromFile2(ByVal f As String) As String
@@ -791,6 +824,8 @@ Public Class Form1
     ' write to the volume. The 64-byte buffer holds the returned structure, and its first 16 bytes
     ' are the ID read below.
     success = Win32.DeviceIoControl(hFile, FSCTL_CREATE_OR_GET_OBJECT_ID, Nothing, 0, bufObjID, 64, wsOutBuffer, Nothing)
+    Dim lastError As Integer = Marshal.GetLastWin32Error()
+    hFile.Close()
 
     idStr = New StringBuilder
 
@@ -800,7 +835,9 @@ Public Class Form1
     For i As Integer = 0 To 15
       idStr.Append(Hex(Marshal.ReadByte(bufObjID, i)))
     Next
+    Marshal.FreeHGlobal(bufObjID)
 
+    If Not success Then Throw New System.ComponentModel.Win32Exception(lastError)
     Return idStr.ToString
   End Function
 

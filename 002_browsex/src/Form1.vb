@@ -235,6 +235,7 @@ Public Class Form1
             sbBody.Replace("{$TAGTEXT}", sbTagText.ToString)
             _sbHtml.Append(sbBody)
         End While
+        sdr.Close()
         StatusBarText()
     End Sub
 
@@ -269,6 +270,7 @@ Public Class Form1
             taglink.Append("<a href=""JavaScript:void(0)"" class=""Tag"" id=""TAG_" & System.Net.WebUtility.HtmlEncode(sdr("TagID").ToString) & """>" & System.Net.WebUtility.HtmlEncode(sdr("Value").ToString) & "</a> ")
             tagtext.Append(System.Net.WebUtility.HtmlEncode(sdr("Value").ToString) & " ")
         End While
+        sdr.Close()
     End Sub
 
     Private Sub WebBrowser1_DocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs) Handles WebBrowser1.DocumentCompleted
@@ -284,6 +286,8 @@ Public Class Form1
         For Each elem In WebBrowser1.Document.GetElementsByTagName("INPUT")
             AddHandler elem.Click, New HtmlElementEventHandler(AddressOf HtmlLink_Click)
         Next
+        ' Every new page shows its images at the chosen icon size.
+        Func_SetIconSize(conf.IconSize)
     End Sub
 
     Private Sub HtmlLink_Click(sender As Object, e As EventArgs)
@@ -294,7 +298,7 @@ Public Class Form1
             Process.Start(fullname.ToString, 1)
         End If
         If CType(sender, HtmlElement).Id.StartsWith("TAG_") Then
-            sbtnForm.Text = "タグ名"
+            FormMode(eFormMode.SearchTagName)
             Dim tag = CType(sender, HtmlElement).InnerText
             cmbForm.Text = tag
             Renew(tag)
@@ -596,7 +600,7 @@ Public Class Form1
     Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles Timer2.Tick
         Form3.Show()
         Form3.Label1.Text = _done_num & "/" & _selected_num & " " & _processing_value
-        Form3.ProgressBar1.Minimum += 1
+        Form3.ProgressBar1.Value = _done_num
     End Sub
 
     Private Sub btnTagCloud_Click(sender As Object, e As EventArgs) Handles btnTagCloud.Click
@@ -613,6 +617,7 @@ Public Class Form1
             Dim val = (64 * sdr("Cnt")) / maxCnt
             sb.Append("<span class=""TagCloud"" style=""font-size:" & val + 8 & "pt""><a href=""JavaScript:void(0)"" class=""Tag"" id=""TAG_" & System.Net.WebUtility.HtmlEncode(sdr("Value").ToString) & """>" & System.Net.WebUtility.HtmlEncode(sdr("Value").ToString) & "</a></span>&nbsp" & vbCrLf)
         End While
+        sdr.Close()
         WebBrowser1.DocumentText = sb.ToString
     End Sub
 
@@ -685,11 +690,10 @@ Public Class Form1
                 mnuViewThumbnails.Checked = False
                 mnuViewDetails.Checked = True
         End Select
-        ' The template paths are relative, so they resolve against the current working directory
-        ' rather than the startup folder.
-        _tmpl_header = File.ReadAllText("tmpl\header_" & mode & ".tpl", Encoding.GetEncoding("UTF-8"))
-        _tmpl_item = File.ReadAllText("tmpl\item_" & mode & ".tpl", Encoding.GetEncoding("UTF-8"))
-        _tmpl_footer = File.ReadAllText("tmpl\footer_" & mode & ".tpl", Encoding.GetEncoding("UTF-8"))
+        ' The templates are read from the startup folder, whatever the working directory is.
+        _tmpl_header = File.ReadAllText(Application.StartupPath & "\tmpl\header_" & mode & ".tpl", Encoding.GetEncoding("UTF-8"))
+        _tmpl_item = File.ReadAllText(Application.StartupPath & "\tmpl\item_" & mode & ".tpl", Encoding.GetEncoding("UTF-8"))
+        _tmpl_footer = File.ReadAllText(Application.StartupPath & "\tmpl\footer_" & mode & ".tpl", Encoding.GetEncoding("UTF-8"))
         Renew(cmbForm.Text)
     End Sub
 
@@ -1042,6 +1046,7 @@ Public Class Form1
                               sdr("Type").ToString.Replace("""", """""") & """,""" & _
                               sdr("Descri").ToString.Replace("""", """""") & """" & vbCrLf)
             End While
+            sdr.Close()
 
             sdr = ExReader("SELECT * FROM Tag ORDER BY TagID")
             While sdr.Read
@@ -1051,6 +1056,7 @@ Public Class Form1
                           sdr("Key").ToString & """,""" & _
                           sdr("Value").ToString.Replace("""", """""") & """" & vbCrLf)
             End While
+            sdr.Close()
 
             ' Encoding.GetEncoding("UTF-8") writes a byte order mark at the start of the file.
             Using sw As New StreamWriter(SaveFileDialog1.FileName, _
@@ -1088,6 +1094,7 @@ Public Class Form1
                               sdr("Type").ToString.Replace("'", "''") & "', '" & _
                               sdr("Descri").ToString.Replace("'", "''") & "');" & vbCrLf)
             End While
+            sdr.Close()
 
             ' Tag inserts follow the File inserts, so replaying the script adds files before the
             ' tags that point at them.
@@ -1103,6 +1110,7 @@ Public Class Form1
                               sdr("Key").ToString & "', '" & _
                               sdr("Value").ToString.Replace("'", "''") & "');" & vbCrLf)
             End While
+            sdr.Close()
 
 
             Using sw As New StreamWriter(SaveFileDialog1.FileName, _
@@ -1172,12 +1180,16 @@ Public Class Form1
         Dim ret = Win32.DeviceIoControl(SFH, FSCTL_CREATE_OR_GET_OBJECT_ID(), _
                               Nothing, 0, _
                               outBuf, 64, bytesReturned, Nothing)
+        Dim lastError As Integer = Marshal.GetLastWin32Error()
+        SFH.Close()
         Dim sb As New StringBuilder
         ' Hex does not zero-pad, so a byte of 5 adds "5" and a byte of 171 adds "AB". The result
         ' only matches strings built the same way.
         For idx As Integer = 0 To 15
             sb.Append(Hex(Marshal.ReadByte(outBuf, idx)))
         Next
+        Marshal.FreeHGlobal(outBuf)
+        If Not ret Then Throw New System.ComponentModel.Win32Exception(lastError)
         Return sb.ToString
     End Function
 

@@ -24,6 +24,7 @@ Public Module SHGetFileInfo
         Public szTypeName As String
     End Structure
 
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
     Public Structure SHFILEINFOW
         Public hIcon As IntPtr
         Public iIcon As Integer
@@ -59,10 +60,14 @@ Public Module SHGetFileInfo
         ' Icon.FromHandle throws on a zero hIcon, for example when the path cannot be resolved or
         ' SHGFI_ICON is absent. Nothing is returned instead.
         Try
-            Return Icon.FromHandle(sfi.hIcon)
+            Return Icon.FromHandle(sfi.hIcon).Clone()
         Catch
             Return Nothing
+        Finally
+            DestroyIcon(sfi.hIcon)
         End Try
     End Function
+
+    Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
 End Module

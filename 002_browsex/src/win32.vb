@@ -132,7 +132,7 @@ Friend Module Win32
         FILE_FLAG_OVERLAPPED = 1073741824
 
         ''' <summary>No Buffering</summary>
-        FILE_FLAG_NO_BUFFERING = 33554432
+        FILE_FLAG_NO_BUFFERING = 536870912
 
         ''' <summary>Random Access</summary>
         FILE_FLAG_RANDOM_ACCESS = 268435456
@@ -147,7 +147,7 @@ Friend Module Win32
         FILE_FLAG_BACKUP_SEMANTICS = 33554432
 
         ''' <summary>Posix Semantics</summary>
-        FILE_FLAG_POSIX_SEMANTICS = 1048576
+        FILE_FLAG_POSIX_SEMANTICS = 16777216
 
         ''' <summary>Open Reparse Point</summary>
         FILE_FLAG_OPEN_REPARSE_POINT = 2097152
@@ -254,7 +254,7 @@ Friend Module Win32
         ByVal lpOutBuffer As IntPtr, _
         ByVal nOutBufferSize As Int32, _
         ByRef lpBytesReturned As Int32, _
-        ByVal lpOverlapped As Threading.NativeOverlapped) As Boolean
+        ByVal lpOverlapped As IntPtr) As Boolean
 
     End Function
 

@@ -1,7 +1,8 @@
-/* Stand-in for the Windows DLLs kernel32 and shell32 under Mono (mapped by agentx's App.config).
-   Only what agentx calls: CreateFile, DeviceIoControl (FSCTL_CREATE_OR_GET_OBJECT_ID) and the Ansi
-   SHGetFileInfo (SHGFI_ICON). A file's object ID here is its device and inode numbers, which stay
-   the same across a rename or a move within the volume, as an NTFS object ID does. */
+/* Stand-in for the Windows DLLs kernel32, shell32 and user32 under Mono (mapped by agentx's
+   App.config). Only what agentx calls: CreateFile, DeviceIoControl (FSCTL_CREATE_OR_GET_OBJECT_ID),
+   the Ansi SHGetFileInfo (SHGFI_ICON) and DestroyIcon. A file's object ID here is its device and
+   inode numbers, which stay the same across a rename or a move within the volume, as an NTFS
+   object ID does. */
 #include <stdint.h>
 #include <string.h>
 #include <sys/stat.h>
@@ -16,8 +17,6 @@
 typedef struct { uint64_t dev, ino; } file_id;
 static file_id slots[1024];
 static unsigned next_slot;
-
-typedef struct { void *internal_low, *internal_high; int offset_low, offset_high; void *event; } native_overlapped;
 
 typedef struct {
     void *hIcon;
@@ -44,7 +43,7 @@ void *CreateFile(const char *path, uint32_t access, uint32_t share, void *securi
 }
 
 int DeviceIoControl(void *handle, uint32_t code, void *in, uint32_t in_size, void *out,
-                    uint32_t out_size, uint32_t *returned, native_overlapped overlapped)
+                    uint32_t out_size, uint32_t *returned, void *overlapped)
 {
     if (handle == NULL || handle == INVALID_HANDLE_VALUE || code != FSCTL_CREATE_OR_GET_OBJECT_ID
         || out == NULL || out_size < 16)
@@ -69,4 +68,10 @@ void *SHGetFileInfo(const char *path, uint32_t attributes, shfileinfo *info, uin
         GdipDisposeImage(bitmap);
     }
     return (void *)1;
+}
+
+/* libgdiplus's icon handle is a GDI+ bitmap. */
+int DestroyIcon(void *icon)
+{
+    return icon != NULL && GdipDisposeImage(icon) == 0;
 }
