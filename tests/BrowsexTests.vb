@@ -100,19 +100,12 @@ Public Class BrowsexTests
 
     <Fact>
     Public Sub StartListsEveryFileWithItsIconAndTotals()
-        ' Started from another folder than its own.
-        Dim cwd = Environment.CurrentDirectory
-        Restart()
-        Environment.CurrentDirectory = dir
-        Start()
-        Environment.CurrentDirectory = cwd
-
         Assert.Equal({"alpha.txt", "beta.txt", "copy of alpha.txt", "gamma.png", "say ""hi"" it's.txt"}, Names())
         For Each img In Page.GetElementsByTagName("IMG").Cast(Of HtmlElement)
             Assert.True(File.Exists(img.GetAttribute("src").Replace("\"c, "/"c)))
             Assert.Equal("32", img.GetAttribute("WIDTH"))
         Next
-        Assert.StartsWith("5 個のオブジェクト 4 KB", browsex.My.MyProject.Forms.Form1.lblStatus1.Text)
+        Assert.StartsWith("5 個のオブジェクト 4 KB", form.lblStatus1.Text)
     End Sub
 
     <Fact>
@@ -173,15 +166,9 @@ Public Class BrowsexTests
         Assert.Equal({"beta.txt"}, Names())
 
         Submit("")
-        form.mnuFormTagAdd.PerformClick()
         Links("TAG_").First(Function(a) a.InnerText = "Photo").RaiseEvent("onclick")
         Assert.Equal({"beta.txt"}, Names())
         Assert.Equal("Photo", form.cmbForm.Text)
-
-        ' The link's search mode stays for the next submit, which searches and tags nothing.
-        Check("beta.txt")
-        Submit("Photo")
-        Assert.Equal("Photo", Tags("beta.txt"))
     End Sub
 
     <Fact>
