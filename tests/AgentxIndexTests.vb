@@ -59,11 +59,11 @@ Public Class AgentxIndexTests
         Assert.True(condition())
     End Sub
 
-    ''' <summary>Runs the action once, while the scan logs the first file it adds.</summary>
-    Private Sub AtFirstFile(action As Action)
+    ''' <summary>Runs the action once, while agentx logs the first line that starts with the prefix.</summary>
+    Private Sub AtFirstLog(prefix As String, action As Action)
         Dim done = False
         AddHandler form.ListBox1.SelectedIndexChanged, Sub()
-                                                           If done OrElse Not CStr(form.ListBox1.SelectedItem).StartsWith("処理中のファイル") Then Return
+                                                           If done OrElse Not CStr(form.ListBox1.SelectedItem).StartsWith(prefix) Then Return
                                                            done = True
                                                            action()
                                                        End Sub
@@ -95,7 +95,7 @@ Public Class AgentxIndexTests
             Next
         Next
         ' A second click while the first file is being added, as a user would stop the scan.
-        AtFirstFile(Sub() form.btnAdd.PerformClick())
+        AtFirstLog("処理中のファイル", Sub() form.btnAdd.PerformClick())
         form.btnAdd.PerformClick()
 
         Assert.Equal(1L, Rows())
@@ -121,18 +121,27 @@ Public Class AgentxIndexTests
     End Sub
 
     <Fact>
-    Public Sub ScanGoesOnWhenWatchingStartsDuringIt()
+    Public Sub ScanAndThumbnailsGoOnWhileWatchedFilesComeIn()
         Dim f = Path.Combine(watch, "new.txt")
         ' At the first file, the user turns watching on and a new file comes in.
-        AtFirstFile(Sub()
-                        form.chkCheck.Checked = True
-                        File.WriteAllText(f, "new")
-                        WaitFor(Function() Rows("FullName = '" & f & "'") = 1)
-                    End Sub)
+        AtFirstLog("処理中のファイル", Sub()
+                                   form.chkCheck.Checked = True
+                                   File.WriteAllText(f, "new")
+                                   WaitFor(Function() Rows("FullName = '" & f & "'") = 1)
+                               End Sub)
         form.btnAdd.PerformClick()
 
         Assert.Equal(3L, Rows())
         Assert.Equal("ファイル追加", form.btnAdd.Text)
+
+        ' Another one comes in while the thumbnails are made.
+        Dim g = Path.Combine(watch, "newer.txt")
+        AtFirstLog(" 1/", Sub()
+                              File.WriteAllText(g, "newer")
+                              WaitFor(Function() Rows("FullName = '" & g & "'") = 1)
+                          End Sub)
+        form.btnMakeThumb.PerformClick()
+        Assert.Equal(4L, Rows())
     End Sub
 
     <Fact>

@@ -322,14 +322,14 @@ Public Class Form1
   ''' <summary>
   ''' SynchronizingObject is the form, so watcher events run on the UI thread one after another.
   ''' Because they share con, they must not run in parallel. An event that comes through DoEvents
-  ''' during a scan gives con back to the scan when it ends.
+  ''' during a scan or a thumbnail run uses the connection the run has open and leaves it open.
   ''' </summary>
   Private Sub FileSystemWatcher1_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Changed
     Dim fi As New FileInfo(e.FullPath)
     Dim odb_v As SQLiteDataReader
-    Dim prevCon As SQLiteConnection = con
+    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
 
-    con = ExOpen("Data Source=" & txtDBFile.Text)
+    If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     odb_v = ExReaderRead("SELECT * FROM File WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
     ' ExReaderRead has already called Read, so this compares against the first row with this path.
     ' A path with no row (a folder, or a file added before watching began) is left alone.
@@ -348,28 +348,25 @@ Public Class Form1
       Logging("Changed: LastWriteTime " & e.FullPath)
     End If
     odb_v.Close()
-    con.Close()
-    con = prevCon
+    If ownCon Then con.Close()
   End Sub
 
   Private Sub FileSystemWatcher1_Renamed(ByVal sender As Object, ByVal e As System.IO.RenamedEventArgs) Handles FileSystemWatcher1.Renamed
-    Dim prevCon As SQLiteConnection = con
-    con = ExOpen("Data Source=" & txtDBFile.Text)
+    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
+    If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     ExNonQuery("UPDATE File SET " & _
                "   FullName = '" & e.FullPath.Replace("'", "''") & "' " & _
                "WHERE FullName = '" & e.OldFullPath.Replace("'", "''") & "'", True)
     Logging("Renamed: " & e.OldFullPath & "->" & e.FullPath)
-    con.Close()
-    con = prevCon
+    If ownCon Then con.Close()
   End Sub
 
   Private Sub FileSystemWatcher1_Deleted(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Deleted
-    Dim prevCon As SQLiteConnection = con
-    con = ExOpen("Data Source=" & txtDBFile.Text)
+    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
+    If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     ExNonQuery("DELETE FROM File WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'", True)
     Logging("Deleted: " & e.FullPath)
-    con.Close()
-    con = prevCon
+    If ownCon Then con.Close()
   End Sub
 
   Private Sub FileSystemWatcher1_Created(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Created
@@ -378,9 +375,9 @@ Public Class Form1
     ' A folder, or a file its writer still holds, cannot be read: it is left for a later scan.
     If md5 Is Nothing Then Exit Sub
     Dim objID As String = GetObjectID(e.FullPath)
-    Dim prevCon As SQLiteConnection = con
+    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
 
-    con = ExOpen("Data Source=" & txtDBFile.Text)
+    If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     ' A known object ID means a file moved into the folder. Its existing row is updated rather
     ' than a duplicate being inserted.
     If ExScalar("SELECT COUNT(FileID) FROM File WHERE ObjectID = '" & objID & "'") > 0 Then
@@ -407,8 +404,7 @@ Public Class Form1
                  "  '" & Path.GetExtension(e.FullPath).Replace("'", "''") & "', " & _
                  "  '' )")
     End If
-    con.Close()
-    con = prevCon
+    If ownCon Then con.Close()
   End Sub
 #End Region
 
