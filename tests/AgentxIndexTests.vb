@@ -174,8 +174,16 @@ Public Class AgentxIndexTests
         Using writer As New FileStream(Path.Combine(watch, "busy.txt"), FileMode.CreateNew, FileAccess.Write, FileShare.None)
             Raise(WatcherChangeTypes.Created, "busy.txt")
         End Using
-
         Assert.Equal(0L, Rows())
+
+        ' A known file changed while its writer still holds it.
+        form.btnAdd.PerformClick()
+        Using writer As New FileStream(Path.Combine(watch, "a.txt"), FileMode.Append, FileAccess.Write, FileShare.None)
+            writer.WriteByte(33)
+            writer.Flush()
+            Raise(WatcherChangeTypes.Changed, "a.txt")
+        End Using
+        Assert.Equal(1L, Rows("Length = 5 AND FullName = '" & Path.Combine(watch, "a.txt") & "'"))
     End Sub
 
     <Fact>

@@ -333,20 +333,25 @@ Public Class Form1
     odb_v = ExReaderRead("SELECT * FROM File WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
     ' ExReaderRead has already called Read, so this compares against the first row with this path.
     ' A path with no row (a folder, or a file added before watching began) is left alone.
-    If Not odb_v.HasRows Then
-    ElseIf fi.Length <> odb_v("Length") Then
-      ExNonQuery("UPDATE File SET " & _
-                 "   Length = '" & fi.Length & "', " & _
-                 "   MD5 = '" & MD5FromFile2(e.FullPath) & "', " & _
-                 "   LastWriteTime = '" & fi.LastWriteTime & "' " & _
-                 "WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
-      Logging("Changed: Length, MD5, LastWriteTime " & e.FullPath)
-    Else
-      ExNonQuery("UPDATE File SET " & _
-                 "   LastWriteTime = '" & fi.LastWriteTime & "' " & _
-                 "WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
-      Logging("Changed: LastWriteTime " & e.FullPath)
-    End If
+    Try
+      If Not odb_v.HasRows Then
+      ElseIf fi.Length <> odb_v("Length") Then
+        ExNonQuery("UPDATE File SET " & _
+                   "   Length = '" & fi.Length & "', " & _
+                   "   MD5 = '" & MD5FromFile2(e.FullPath) & "', " & _
+                   "   LastWriteTime = '" & fi.LastWriteTime & "' " & _
+                   "WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
+        Logging("Changed: Length, MD5, LastWriteTime " & e.FullPath)
+      Else
+        ExNonQuery("UPDATE File SET " & _
+                   "   LastWriteTime = '" & fi.LastWriteTime & "' " & _
+                   "WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
+        Logging("Changed: LastWriteTime " & e.FullPath)
+      End If
+    Catch ex As Exception
+      ' A file its writer still holds cannot be read: the row stays as it was.
+      Logging(ex.Message & " " & e.FullPath)
+    End Try
     odb_v.Close()
     If ownCon Then con.Close()
   End Sub
