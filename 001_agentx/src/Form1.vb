@@ -327,7 +327,7 @@ Public Class Form1
   Private Sub FileSystemWatcher1_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Changed
     Dim fi As New FileInfo(e.FullPath)
     Dim odb_v As SQLiteDataReader
-    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
+    Dim ownCon As Boolean = Not ExIsOpen()
 
     If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     odb_v = ExReaderRead("SELECT * FROM File WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'")
@@ -357,7 +357,7 @@ Public Class Form1
   End Sub
 
   Private Sub FileSystemWatcher1_Renamed(ByVal sender As Object, ByVal e As System.IO.RenamedEventArgs) Handles FileSystemWatcher1.Renamed
-    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
+    Dim ownCon As Boolean = Not ExIsOpen()
     If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     ExNonQuery("UPDATE File SET " & _
                "   FullName = '" & e.FullPath.Replace("'", "''") & "' " & _
@@ -367,7 +367,7 @@ Public Class Form1
   End Sub
 
   Private Sub FileSystemWatcher1_Deleted(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Deleted
-    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
+    Dim ownCon As Boolean = Not ExIsOpen()
     If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     ExNonQuery("DELETE FROM File WHERE FullName = '" & e.FullPath.Replace("'", "''") & "'", True)
     Logging("Deleted: " & e.FullPath)
@@ -380,7 +380,7 @@ Public Class Form1
     ' A folder, or a file its writer still holds, cannot be read: it is left for a later scan.
     If md5 Is Nothing Then Exit Sub
     Dim objID As String = GetObjectID(e.FullPath)
-    Dim ownCon As Boolean = con Is Nothing OrElse con.State <> ConnectionState.Open
+    Dim ownCon As Boolean = Not ExIsOpen()
 
     If ownCon Then con = ExOpen("Data Source=" & txtDBFile.Text)
     ' A known object ID means a file moved into the folder. Its existing row is updated rather
@@ -415,9 +415,9 @@ Public Class Form1
 
   Private Sub chkCheck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkCheck.CheckedChanged
     If chkCheck.Checked Then
-      ' This connection is never opened here. Each watcher event opens its own connection into
-      ' con. A running scan keeps its open one.
-      If con Is Nothing OrElse con.State = ConnectionState.Closed Then con = ExConnection("Data Source=" & txtDBFile.Text)
+      ' This connection is never opened here. A watcher event opens its own connection into con
+      ' unless a run holds one open, and a running scan keeps its open one.
+      If Not ExIsOpen() Then con = ExConnection("Data Source=" & txtDBFile.Text)
       Me.FileSystemWatcher1.Path = txtWatchDir.Text
       Me.FileSystemWatcher1.EnableRaisingEvents = True
     Else
@@ -558,6 +558,13 @@ Public Class Form1
     newCon = New SQLiteConnection(conStr)
     newCon.Open()
     Return newCon
+  End Function
+
+  ''' <summary>
+  ''' True while a scan, thumbnail run or other job holds con open.
+  ''' </summary>
+  Private Function ExIsOpen() As Boolean
+    Return con IsNot Nothing AndAlso con.State = ConnectionState.Open
   End Function
 
   Private Function ExNonQuery(ByVal sql As String, Optional ByVal logging As Boolean = False) As Integer
