@@ -997,16 +997,16 @@ Public Class Form1
     End Sub
     Private Function Func_Unit(value As Double, mode As UnitMode) As String
         Select Case mode
-            Case mode.Byte_
+            Case UnitMode.Byte_
                 Return value.ToString("#,# B")
-            Case mode.Kilo
+            Case UnitMode.Kilo
                 ' Kilobytes round up, so 1500 bytes shows as "2 KB".
                 Return Math.Ceiling(value / 1024).ToString("#,# KB")
-            Case mode.Mega
+            Case UnitMode.Mega
                 Return (value / 1048576).ToString("#,#.## MB")
-            Case mode.Giga
+            Case UnitMode.Giga
                 Return (value / 1073741824).ToString("#,#.## GB")
-            Case mode.Tera
+            Case UnitMode.Tera
                 Return (value / 1099511627776).ToString("#,#.## TB")
             Case Else
                 ' Auto picks the largest unit the value strictly exceeds. Exactly 1024 bytes stays
