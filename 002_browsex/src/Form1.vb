@@ -133,9 +133,7 @@ Public Class Form1
     End Sub
 
     Private Sub Footer()
-        Dim sbFooter As New StringBuilder
-        sbFooter.Append(_tmpl_footer)
-        _sbHtml.Append(sbFooter)
+        _sbHtml.Append(_tmpl_footer)
 
     End Sub
 
@@ -769,7 +767,7 @@ Public Class Form1
         mnuViewBySize.Checked = ("Length" = conf.Sort)
         mnuViewByMD5.Checked = ("MD5" = conf.Sort)
 
-        Renew(_cmbForm.Text)
+        Renew(cmbForm.Text)
 
     End Sub
 
