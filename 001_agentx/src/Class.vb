@@ -21,12 +21,11 @@ Public Module SHGetFileInfo
     Public Declare Ansi Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
 
     Public Function SHGetFileInfoWEx(ByVal pszPath As String, ByVal uFlags As Integer) As System.Drawing.Icon
-        Dim ret As Long
         Dim shinfo As New SHFILEINFOW
 
         ' The return value is never checked. If the call fails or uFlags lacks SHGFI_ICON, hIcon
         ' stays IntPtr.Zero. Icon.FromHandle then throws, and the Catch returns Nothing instead.
-        ret = SHGetFileInfoW(pszPath, 0, shinfo, Marshal.SizeOf(shinfo), uFlags)
+        SHGetFileInfoW(pszPath, 0, shinfo, Marshal.SizeOf(shinfo), uFlags)
 
         Try
             Return System.Drawing.Icon.FromHandle(shinfo.hIcon).Clone()

@@ -196,7 +196,6 @@ Public Class Form1
     Dim x As Integer
     Dim y As Integer
     src = New Bitmap(f)
-    Dim sizes() As Integer = {32, 64, 128, 256}
     Dim dir = Path.Combine(txtIconCacheDir.Text, PathFromString(md5, _cache_dir_level))
 
     ' The longer side is scaled to 256 and the aspect ratio kept. For example, 1024×768 gives p =

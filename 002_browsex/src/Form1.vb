@@ -606,7 +606,6 @@ Public Class Form1
         ' The first row of the descending counts is the largest group, and ExScalar returns only
         ' that value.
         Dim maxCnt = ExScalar("SELECT COUNT(TagID) as Cnt FROM Tag GROUP BY Value ORDER BY Cnt DESC")
-        Dim minCnt = ExScalar("SELECT COUNT(TagID) as Cnt FROM Tag GROUP BY Value ORDER BY Cnt")
         sb.Append("<html><body>")
         Dim sdr As SQLiteDataReader = ExReader("SELECT *, COUNT(*) AS Cnt FROM Tag GROUP BY Value ORDER BY Value")
         While sdr.Read

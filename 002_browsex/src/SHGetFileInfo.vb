@@ -50,10 +50,9 @@ Public Module SHGetFileInfo
         ByVal uFlags As Integer) As IntPtr
 
     Public Function SHGetFileInfoWEx(ByVal pszPath As String, ByVal uFlags As Integer) As Icon
-        Dim ret As Long
         Dim sfi As New SHFILEINFOW
 
-        ret = SHGetFileInfoW(pszPath, 0, sfi, _
+        SHGetFileInfoW(pszPath, 0, sfi, _
             Marshal.SizeOf(sfi), _
             uFlags)
 
