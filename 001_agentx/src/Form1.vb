@@ -171,19 +171,19 @@ Public Class Form1
     If f.EndsWith(".jpg") Or f.EndsWith(".png") Or f.EndsWith("gif") Or f.EndsWith("bmp") Then
       CreateThumnail(f, md5)
     Else
-      Dim hTrayIcon As IntPtr
-      Dim trayIcon As New SHGetFileInfo.SHFILEINFO
-      hTrayIcon = SHGetFileInfo(f, 0, trayIcon, Marshal.SizeOf(trayIcon), &H100)
+      Dim ret As IntPtr
+      Dim shinfo As New SHGetFileInfo.SHFILEINFO
+      ret = SHGetFileInfo(f, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON)
 
-      ' A non-zero return means trayIcon was filled in.
-      If Not hTrayIcon.Equals(IntPtr.Zero) Then
-        Dim bm As Bitmap = Icon.FromHandle(trayIcon.hIcon).ToBitmap
+      ' A non-zero return means shinfo was filled in.
+      If Not ret.Equals(IntPtr.Zero) Then
+        Dim bm As Bitmap = Icon.FromHandle(shinfo.hIcon).ToBitmap
 
         Using fs As New FileStream(cache_file, FileMode.Create)
           bm.Save(fs, Imaging.ImageFormat.Png)
         End Using
         bm.Dispose()
-        DestroyIcon(trayIcon.hIcon)
+        DestroyIcon(shinfo.hIcon)
       End If
     End If
   End Sub
