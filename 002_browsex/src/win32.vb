@@ -33,13 +33,13 @@ Friend Module Win32
         STANDARD_RIGHTS_REQUIRED = 983040
 
         ''' <summary>Read access. Equivalent to READ_CONTROL</summary>
-        STANDARD_RIGHTS_READ = 131072
+        STANDARD_RIGHTS_READ = READ_CONTROL
 
         ''' <summary>Write access. Equivalent to READ_CONTROL</summary>
-        STANDARD_RIGHTS_WRITE = 131072
+        STANDARD_RIGHTS_WRITE = READ_CONTROL
 
         ''' <summary>Execute access. Equivalent to READ_CONTROL</summary>
-        STANDARD_RIGHTS_EXECUTE = 131072
+        STANDARD_RIGHTS_EXECUTE = READ_CONTROL
 
         ''' <summary>Required to a access SACL.</summary>
         ACCESS_SYSTEM_SECURITY = 16777216
