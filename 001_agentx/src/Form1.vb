@@ -820,7 +820,7 @@ Public Class Form1
   End Function
 
   Public Function GetObjectID(ByVal _f As String) As String
-    Dim wsOutBuffer As Integer
+    Dim bytesReturned As Integer
     Dim hFile As Microsoft.Win32.SafeHandles.SafeFileHandle
     Dim bufObjID As IntPtr = Marshal.AllocHGlobal(64)
     Dim idStr As StringBuilder
@@ -830,7 +830,7 @@ Public Class Form1
     ' The create-or-get control code gives a file without an object ID a new one, so this call can
     ' write to the volume. The 64-byte buffer holds the returned structure, and its first 16 bytes
     ' are the ID read below.
-    success = Win32.DeviceIoControl(hFile, FSCTL_CREATE_OR_GET_OBJECT_ID, Nothing, 0, bufObjID, 64, wsOutBuffer, Nothing)
+    success = Win32.DeviceIoControl(hFile, FSCTL_CREATE_OR_GET_OBJECT_ID, Nothing, 0, bufObjID, 64, bytesReturned, Nothing)
     Dim lastError As Integer = Marshal.GetLastWin32Error()
     hFile.Close()
 
