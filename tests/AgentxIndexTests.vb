@@ -110,7 +110,7 @@ Public Class AgentxIndexTests
         WaitFor(Function() Rows("FullName = '" & f & "' AND Length = 3") = 1)
 
         File.AppendAllText(f, "two")
-                WaitFor(Function() Rows("FullName = '" & f & "' AND Length = 6 AND MD5 = '" & Md5Of(f) & "'") = 1)
+        WaitFor(Function() Rows("FullName = '" & f & "' AND Length = 6 AND MD5 = '" & Md5Of(f) & "'") = 1)
 
         Dim g = Path.Combine(watch, "renamed.txt")
         File.Move(f, g)

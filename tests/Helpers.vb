@@ -4,7 +4,7 @@ Imports System.Data.SQLite
 
 Friend Module Helpers
 
-    ''' <summary>Answers the next modal dialog (a message box) with the given result, as a user would.</summary>
+    ''' <summary>The dialog that was answered last.</summary>
     Friend LastDialog As Form
     Private pending As Timer
 
