@@ -1152,7 +1152,7 @@ Public Class Form1
     End Function
 
     ''' <summary>
-    ''' For device 9 and function 48 this is &amp;H900C0; function 39 below gives 589980
+    ''' For device 9 and function 48 this is &amp;H900C0; function 39 above gives 589980
     ''' (&amp;H9009C).
     ''' </summary>
     Private Function FSCTL_CREATE_OR_GET_OBJECT_ID() As Long
